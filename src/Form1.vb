@@ -68,76 +68,76 @@ Public Class Form1
                     End If
             End If
 
-            Dim SrcReader As StreamReader = New StreamReader(SrcFile)
-            Dim DestWriter As StreamWriter = New StreamWriter(DestFile, False, Encoding.Unicode)
-            EngineFlag = 0
-            Do
-                Ans = SrcReader.ReadLine
-                ResLine = Ans
-                x = -1
-                If Not Ans Is Nothing Then x = Ans.IndexOf("EngineData")
-                ' The flag is never reset, so every line from EngineData onward is copied
-                ' unchanged.
-                If x <> -1 Then EngineFlag = 1
-                If EngineFlag = 0 Then
+            Using SrcReader As StreamReader = New StreamReader(SrcFile), DestWriter As StreamWriter = New StreamWriter(DestFile, False, Encoding.Unicode)
+                EngineFlag = 0
+                Do
+                    Ans = SrcReader.ReadLine
+                    ResLine = Ans
+                    x = -1
+                    If Not Ans Is Nothing Then x = Ans.IndexOf("EngineData")
+                    ' The flag is never reset, so every line from EngineData onward is copied
+                    ' unchanged.
+                    If x <> -1 Then EngineFlag = 1
+                    If EngineFlag = 0 Then
 
-                    x = -1
-                    If Not Ans Is Nothing Then x = Ans.IndexOf("Position")
-                    If x <> -1 Then
-                        Pos = Ans.IndexOf("(")
-                        ' IndexOf is 0-based and Mid is 1-based, so Pos+2 starts just after "(".
-                        ' Repeated spaces give empty entries, which the j counter skips.
-                        LineA = Split(Mid(Ans, Pos + 2), " ")
-                        j = 1
-                        For i = 0 To LineA.Length - 1
-                            If LineA(i) <> "" Then
-                                ' Mirrors the position by negating the first and third values and
-                                ' keeping the second. For example, "( 1.2 2.5 -3 )" becomes "(
-                                ' -1.2 2.5 3 )".
-                                If j = 1 Then x1 = Convert.ToSingle(LineA(i)) * -1
-                                If j = 2 Then x2 = Convert.ToSingle(LineA(i))
-                                If j = 3 Then x3 = Convert.ToSingle(LineA(i)) * -1
-                                j += 1
-                            End If
-                        Next
-                        ' Only the text before "(" and the first three values are kept.
-                        ResLine = Mid(Ans, 1, Pos) & "( " & Convert.ToString(x1) & " " & Convert.ToString(x2) & " " & Convert.ToString(x3) & " )"
-                    End If
-                    x = -1
-                    If Not Ans Is Nothing Then x = Ans.IndexOf("Direction")
-                    If x <> -1 Then
-                        Pos = Ans.IndexOf("(")
-                        LineA = Split(Mid(Ans, Pos + 2), " ")
-                        j = 1
-                        For i = 0 To LineA.Length - 1
-                            If LineA(i) <> "" Then
-                                If j = 1 Then x1 = Convert.ToSingle(LineA(i))
-                                If j = 2 Then
-                                    x2 = Convert.ToSingle(LineA(i))
-                                    ' Turns the second value 180 away from zero, not wrapped. For
-                                    ' example, 30 becomes 210 and -30 becomes -210.
-                                    If x2 < 0.0F Then
-                                        x2 = x2 - 180.0F
-                                    Else
-                                        x2 = x2 + 180.0F
-                                    End If
+                        x = -1
+                        If Not Ans Is Nothing Then x = Ans.IndexOf("Position")
+                        If x <> -1 Then
+                            Pos = Ans.IndexOf("(")
+                            ' IndexOf is 0-based and Mid is 1-based, so Pos+2 starts just after "(".
+                            ' Repeated spaces give empty entries, which the j counter skips.
+                            LineA = Split(Mid(Ans, Pos + 2), " ")
+                            j = 1
+                            For i = 0 To LineA.Length - 1
+                                If LineA(i) <> "" Then
+                                    ' Mirrors the position by negating the first and third values and
+                                    ' keeping the second. For example, "( 1.2 2.5 -3 )" becomes "(
+                                    ' -1.2 2.5 3 )".
+                                    If j = 1 Then x1 = Convert.ToSingle(LineA(i)) * -1
+                                    If j = 2 Then x2 = Convert.ToSingle(LineA(i))
+                                    If j = 3 Then x3 = Convert.ToSingle(LineA(i)) * -1
+                                    j += 1
                                 End If
-                                If j = 3 Then x3 = Convert.ToSingle(LineA(i))
-                                j += 1
-                            End If
-                        Next
+                            Next
+                            ' Only the text before "(" and the first three values are kept.
+                            ResLine = Mid(Ans, 1, Pos) & "( " & Convert.ToString(x1) & " " & Convert.ToString(x2) & " " & Convert.ToString(x3) & " )"
+                        End If
+                        x = -1
+                        If Not Ans Is Nothing Then x = Ans.IndexOf("Direction")
+                        If x <> -1 Then
+                            Pos = Ans.IndexOf("(")
+                            LineA = Split(Mid(Ans, Pos + 2), " ")
+                            j = 1
+                            For i = 0 To LineA.Length - 1
+                                If LineA(i) <> "" Then
+                                    If j = 1 Then x1 = Convert.ToSingle(LineA(i))
+                                    If j = 2 Then
+                                        x2 = Convert.ToSingle(LineA(i))
+                                        ' Turns the second value 180 away from zero, not wrapped. For
+                                        ' example, 30 becomes 210 and -30 becomes -210.
+                                        If x2 < 0.0F Then
+                                            x2 = x2 - 180.0F
+                                        Else
+                                            x2 = x2 + 180.0F
+                                        End If
+                                    End If
+                                    If j = 3 Then x3 = Convert.ToSingle(LineA(i))
+                                    j += 1
+                                End If
+                            Next
 
-                        ResLine = Mid(Ans, 1, Pos) & "( " & Convert.ToString(x1) & " " & Convert.ToString(x2) & " " & Convert.ToString(x3) & " )"
+                            ResLine = Mid(Ans, 1, Pos) & "( " & Convert.ToString(x1) & " " & Convert.ToString(x2) & " " & Convert.ToString(x3) & " )"
+                        End If
+
                     End If
-
-                End If
-                ' The last ReadLine returns Nothing at end of file, and that value is not written.
-                If Not Ans Is Nothing Then
-                    DestWriter.WriteLine(ResLine)
-                End If
-            Loop While Not Ans Is Nothing
-            SrcReader.Close()
-            DestWriter.Close()
+                    ' The last ReadLine returns Nothing at end of file, and that value is not written.
+                    If Not Ans Is Nothing Then
+                        DestWriter.WriteLine(ResLine)
+                    End If
+                Loop While Not Ans Is Nothing
+                SrcReader.Close()
+                DestWriter.Close()
+            End Using
 
             OldText = Label1.Text
             oldsize = Label1.Font.Size

@@ -63,10 +63,13 @@ Public Class JobTests
                                                    End Sub
                           clicker.Start()
                           Dim panel = Window.Controls("Panel1")
-                          For Each raise In {"OnDragEnter", "OnDragDrop"}
-                              GetType(Control).GetMethod(raise, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panel, {e})
-                          Next
-                          clicker.Dispose()
+                          Try
+                              For Each raise In {"OnDragEnter", "OnDragDrop"}
+                                  GetType(Control).GetMethod(raise, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panel, {e})
+                              Next
+                          Finally
+                              clicker.Dispose()
+                          End Try
                       End Sub)
         Assert.Equal(DragDropEffects.All, e.Effect)
         Return warned
@@ -94,6 +97,13 @@ Public Class JobTests
         Dim rv = Path.Combine(Folder, "cab_rv.cvf")
         Assert.Equal(New Byte() {&HFF, &HFE}, IO.File.ReadAllBytes(rv).Take(2))
         Assert.Equal(Mirrored, IO.File.ReadAllLines(rv, Encoding.Unicode))
+        ' A value that is not a number stops the copy, and leaves neither file open.
+        Dim bad = CabFile("bad.cvf")
+        IO.File.WriteAllText(bad, Cab.Replace("-4", "x"), Encoding.Unicode)
+        Assert.Throws(Of TargetInvocationException)(Sub() Drop(bad))
+        For Each file In {bad, Path.Combine(Folder, "bad_rv.cvf")}
+            IO.File.Open(file, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        Next
     End Sub
 
     <Fact>
