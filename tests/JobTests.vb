@@ -98,7 +98,7 @@ Public Class JobTests
         Assert.Equal(New Byte() {&HFF, &HFE}, IO.File.ReadAllBytes(rv).Take(2))
         Assert.Equal(Mirrored, IO.File.ReadAllLines(rv, Encoding.Unicode))
         ' A value that is not a number stops the copy, and leaves neither file open.
-        Dim bad = CabFile("bad.cvf")
+        Dim bad = Path.Combine(Folder, "bad.cvf")
         IO.File.WriteAllText(bad, Cab.Replace("-4", "x"), Encoding.Unicode)
         Assert.Throws(Of TargetInvocationException)(Sub() Drop(bad))
         For Each file In {bad, Path.Combine(Folder, "bad_rv.cvf")}
